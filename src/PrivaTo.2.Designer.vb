@@ -1,0 +1,49 @@
+Partial Class PrivaTo
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents ComboBox_ReMap As System.Windows.Forms.ComboBox
+    Friend WithEvents Button_ReMap As System.Windows.Forms.Button
+    Friend WithEvents CheckBox_Remote As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox_RFOutputOn As System.Windows.Forms.CheckBox
+    Friend WithEvents FrequencyLabel As System.Windows.Forms.Label
+    Friend WithEvents FreqStepLabel As System.Windows.Forms.Label
+    Friend WithEvents FreqStartLabel As System.Windows.Forms.Label
+    Friend WithEvents TextBox_FreqStart As System.Windows.Forms.TextBox
+    Friend WithEvents FreqStopLabel As System.Windows.Forms.Label
+    Friend WithEvents TextBox_FreqStop As System.Windows.Forms.TextBox
+    Friend WithEvents PowerLabel As System.Windows.Forms.Label
+    Friend WithEvents PowerStepLabel As System.Windows.Forms.Label
+    Friend WithEvents PowerStartLabel As System.Windows.Forms.Label
+    Friend WithEvents TextBox_PowerStart As System.Windows.Forms.TextBox
+    Friend WithEvents PowerStopLabel As System.Windows.Forms.Label
+    Friend WithEvents TextBox_PowerStop As System.Windows.Forms.TextBox
+    Friend WithEvents Button_Start As System.Windows.Forms.Button
+    Friend WithEvents Button_Stop As System.Windows.Forms.Button
+    Friend WithEvents CheckBox_Cont As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBox_Sweep As System.Windows.Forms.ComboBox
+    Friend WithEvents CountLabel As System.Windows.Forms.Label
+    Friend WithEvents DwellTimeLabel As System.Windows.Forms.Label
+    Friend WithEvents DirectionLabel As System.Windows.Forms.Label
+    Friend WithEvents ComboBox_Direction As System.Windows.Forms.ComboBox
+    Friend WithEvents TrigSourceLabel As System.Windows.Forms.Label
+    Friend WithEvents ComboBox_TrigSource As System.Windows.Forms.ComboBox
+    Friend WithEvents CheckBox_Lockout As System.Windows.Forms.CheckBox
+    Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents RemapHardwareToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RefreshToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CloseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TimerSweep As System.Windows.Forms.Timer
+    Friend WithEvents FrequencyUpDown As TALDAVEXUpDown
+    Friend WithEvents FreqStepUpDown As TALDAVEXUpDown
+    Friend WithEvents PowerUpDown As TALDAVEXUpDown
+    Friend WithEvents PowerStepUpDown As TALDAVEXUpDown
+    Friend WithEvents SweepUpDown As TALDAVEXUpDown
+    Friend WithEvents DwellTimeUpDown As TALDAVEXUpDown
+    Friend WithEvents ShowSweepParametersToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AouToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents Button_Trig As Button
+    Friend WithEvents Timer_PollDevice As Timer
+    Friend WithEvents LabelSlope As Label
+End Class
