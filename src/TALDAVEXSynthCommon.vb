@@ -57,6 +57,22 @@ Friend Module TALDAVEXSynthCommon
     End Enum
 
     ''' <summary>
+    ''' The modes SetPowerSweepMode and SetFreqSweepMode take, with the values Process_SweepMode
+    ''' passes: 1 CW, 2 sweep, 4 power list and 3 frequency list.
+    ''' </summary>
+    Public Enum PowSweepMode As Integer
+        CW = TALDAVEX_Sweep_Mode_Enum.TALDAVEX_Sweep_Mode_CW
+        Sweep = TALDAVEX_Sweep_Mode_Enum.TALDAVEX_Sweep_Mode_SWEEP
+        List = TALDAVEX_Sweep_Mode_Enum.TALDAVEX_Sweep_Mode_PowList
+    End Enum
+
+    Public Enum FreqSweepMode As Integer
+        CW = TALDAVEX_Sweep_Mode_Enum.TALDAVEX_Sweep_Mode_CW
+        Sweep = TALDAVEX_Sweep_Mode_Enum.TALDAVEX_Sweep_Mode_SWEEP
+        List = TALDAVEX_Sweep_Mode_Enum.TALDAVEX_Sweep_Mode_FreqList
+    End Enum
+
+    ''' <summary>
     ''' Zero means success. Both negative and positive values are failures.
     ''' </summary>
     Public Enum TALDAVEX_ERROR_CODES As Integer

@@ -1,0 +1,69 @@
+' Stand-in for WMI's Win32_SerialPort (System.Management), which Mono does not serve. It lists the
+' serial ports found in one folder: $PRIVATO_PORTS, or privato-ports in the temp folder. Each port
+' is a tty, or a link to one, named like COM5, with its PNPDeviceID in COM5.pnp beside it. A port's
+' Status is "OK" while its tty is there. Only the members PrivaTo calls are here.
+Imports System.Collections
+Imports System.IO
+
+Namespace System.Management
+
+    Public Class ManagementClass
+        Private ReadOnly m_Path As String
+
+        Public Sub New(ByVal path As String)
+            m_Path = path
+        End Sub
+
+        Public Shared ReadOnly Property PortFolder() As String
+            Get
+                Dim folder As String = Environment.GetEnvironmentVariable("PRIVATO_PORTS")
+                If String.IsNullOrEmpty(folder) Then folder = Path.Combine(Path.GetTempPath(), "privato-ports")
+                Return folder
+            End Get
+        End Property
+
+        Public Function GetInstances() As ManagementObjectCollection
+            Dim ports As New List(Of ManagementObject)
+            If m_Path = "Win32_SerialPort" AndAlso Directory.Exists(PortFolder) Then
+                For Each pnp As String In Directory.GetFiles(PortFolder, "*.pnp")
+                    Dim port As String = Path.Combine(PortFolder, Path.GetFileNameWithoutExtension(pnp))
+                    Try
+                        Dim obj As New ManagementObject
+                        obj.Properties("DeviceID") = Path.GetFileName(port)
+                        obj.Properties("PNPDeviceID") = File.ReadAllText(pnp).Trim()
+                        obj.Properties("Status") = If(File.Exists(port), "OK", "Error")
+                        ports.Add(obj)
+                    Catch ex As IOException
+                        ' The port went away while it was being read.
+                    End Try
+                Next
+            End If
+            Return New ManagementObjectCollection(ports)
+        End Function
+    End Class
+
+    Public Class ManagementObjectCollection
+        Implements IEnumerable
+
+        Private ReadOnly m_Items As List(Of ManagementObject)
+
+        Friend Sub New(ByVal items As List(Of ManagementObject))
+            m_Items = items
+        End Sub
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return m_Items.GetEnumerator()
+        End Function
+    End Class
+
+    Public Class ManagementObject
+        Friend Properties As New Dictionary(Of String, Object)
+
+        Default Public ReadOnly Property Item(ByVal propertyName As String) As Object
+            Get
+                Return Properties(propertyName)
+            End Get
+        End Property
+    End Class
+
+End Namespace

@@ -1,0 +1,65 @@
+Imports System.IO
+Imports System.Threading
+
+''' <summary>
+''' The program's main window as the start builds it: a form holding one PrivaTo control. Each
+''' test gets a fresh window, a port folder of its own and the program's module state reset.
+''' </summary>
+Public Class Window
+    Implements IDisposable
+
+    Public ReadOnly PortFolder As String = Path.Combine(Path.GetTempPath(), "privato-test-" & Guid.NewGuid().ToString("N"))
+    Public ReadOnly Form As New Form
+    Public Synth As PrivaTo
+
+    Public Sub New()
+        Directory.CreateDirectory(PortFolder)
+        Environment.SetEnvironmentVariable("PRIVATO_PORTS", PortFolder)
+    End Sub
+
+    ''' <summary>
+    ''' Starts the window: PrivaTo_Load runs and maps the hardware found in the port folder.
+    ''' </summary>
+    Public Function Start() As PrivaTo
+        CurrSynth = Nothing
+        NumSynthList = 0
+        FreqListObj = Nothing
+        Synth = New PrivaTo
+        Form.AutoSize = True
+        Form.Controls.Add(Synth)
+        Form.Show()
+        Pump(50)
+        Return Synth
+    End Function
+
+    ''' <summary>
+    ''' Runs the message loop for ms milliseconds, so timers tick.
+    ''' </summary>
+    Public Shared Sub Pump(ByVal ms As Integer)
+        Dim until As DateTime = DateTime.Now.AddMilliseconds(ms)
+        Do
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop While DateTime.Now < until
+    End Sub
+
+    ''' <summary>
+    ''' Runs the message loop until cond holds or seconds have passed; returns cond.
+    ''' </summary>
+    Public Shared Function WaitFor(ByVal cond As Func(Of Boolean), ByVal seconds As Double) As Boolean
+        Dim until As DateTime = DateTime.Now.AddSeconds(seconds)
+        While Not cond() And DateTime.Now < until
+            Pump(50)
+        End While
+        Return cond()
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            f.Close()
+        Next
+        If CurrSynth.SynthObj IsNot Nothing Then CurrSynth.SynthObj.Close()
+        Form.Dispose()
+        Directory.Delete(PortFolder, True)
+    End Sub
+End Class
