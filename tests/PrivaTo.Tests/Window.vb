@@ -11,11 +11,22 @@ Public Class Window
     Public ReadOnly PortFolder As String = Path.Combine(Path.GetTempPath(), "privato-test-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Form As New Form
     Public Synth As PrivaTo
+    Public ReadOnly Devices As New List(Of SynthStandIn.Synthesizer)
 
     Public Sub New()
         Directory.CreateDirectory(PortFolder)
         Environment.SetEnvironmentVariable("PRIVATO_PORTS", PortFolder)
     End Sub
+
+    ''' <summary>
+    ''' Plugs in a synthesizer stand-in on port.
+    ''' </summary>
+    Public Function Plug(ByVal port As String, ByVal model As String, ByVal serial As String, Optional ByVal firmware As String = "2.50 r4.8", Optional ByVal cal As Integer = 0) As SynthStandIn.Synthesizer
+        Dim dev As New SynthStandIn.Synthesizer(port, model, serial, firmware, cal)
+        dev.Start()
+        Devices.Add(dev)
+        Return dev
+    End Function
 
     ''' <summary>
     ''' Starts the window: PrivaTo_Load runs and maps the hardware found in the port folder.
@@ -60,6 +71,9 @@ Public Class Window
         Next
         If CurrSynth.SynthObj IsNot Nothing Then CurrSynth.SynthObj.Close()
         Form.Dispose()
+        For Each dev As SynthStandIn.Synthesizer In Devices
+            dev.Stop()
+        Next
         Directory.Delete(PortFolder, True)
     End Sub
 End Class
