@@ -249,10 +249,11 @@ Partial Public Class PrivaTo
 
         sq = ComboBox_ReMap.Text
 
-        ' Entry text must be at least 16 characters, with a 4-character model taken from index 5
-        ' and a 6-character serial from index 10. Shorter text makes Substring throw.
-        xm = sq.Substring(5, 4)
-        xs = sq.Substring(10, 6)
+        ' Entry text is "TALDAVEX-T<model>#<serial>", as MapHardware writes it: the 4-character
+        ' model starts at index 10 and the serial follows the "#" at index 14. Shorter text makes
+        ' Substring throw.
+        xm = sq.Substring(10, 4)
+        xs = sq.Substring(15)
 
         ' IF THIS IS THE CURRENT SYNTH THEN RETURN NO CHANGE
         If ((CurrSynth.Model = xm) And (CurrSynth.Serial = xs)) Then

@@ -25,7 +25,9 @@ Namespace System.Management
         Public Function GetInstances() As ManagementObjectCollection
             Dim ports As New List(Of ManagementObject)
             If m_Path = "Win32_SerialPort" AndAlso Directory.Exists(PortFolder) Then
-                For Each pnp As String In Directory.GetFiles(PortFolder, "*.pnp")
+                Dim pnps() As String = Directory.GetFiles(PortFolder, "*.pnp")
+                Array.Sort(pnps)
+                For Each pnp As String In pnps
                     Dim port As String = Path.Combine(PortFolder, Path.GetFileNameWithoutExtension(pnp))
                     Try
                         Dim obj As New ManagementObject
