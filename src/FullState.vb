@@ -4,7 +4,8 @@
 '''   Ver, Freq, FreqRes, FreqStart, FreqStop, FreqStep, Pow, PowStart, PowStop, PowStep,
 '''   Remote, KLOC, Outp, InitCont, FreqMode, PowMode, SweepCount, SweepDwell, SweepDir,
 '''   TrigSrc, TrigSlope, OPER_SWE, OPER_TRIG_WAIT
-''' Ver          1 from firmware 1.8, 2 from later firmware.
+''' Ver          1 from firmware 1.8, 2 from later firmware. Version 1 sends 0 for PowStart, PowStop
+'''              and TrigSrc: firmware 1.8 answers those only to pow:star?, pow:stop? and trig:sour?.
 ''' Freq..Step   kHz in version 1, Hz in version 2.
 ''' Pow..PowStop tenths of a dBm in version 1, hundredths of a dBm in version 2.
 ''' PowStep      tenths of a dB on the T2100, hundredths of a dB on the other models.

@@ -372,12 +372,12 @@ Public Class Synthesizer
         Dim pScale As Double = If(ver = 1, 10, 100)
         Dim f() As Double = {
             ver, Freq * fScale, If(Model = "2100", 10000, 1) * fScale, FreqStart * fScale, FreqStop * fScale,
-            FreqStep * fScale, Math.Round(Pow * pScale), Math.Round(PowStart * pScale), Math.Round(PowStop * pScale),
+            FreqStep * fScale, Math.Round(Pow * pScale), If(ver = 1, 0, Math.Round(PowStart * pScale)), If(ver = 1, 0, Math.Round(PowStop * pScale)),
             Math.Round(PowStep * If(Model = "2100", 10, 100)),
             Bit(Remote), Bit(KLOC), Bit(Outp), Bit(InitCont),
             Array.IndexOf({"SWE", "LIST"}, FreqMode) + 1, Array.IndexOf({"SWE", "LIST"}, PowMode) + 1,
             SweepCount, Math.Round(Dwell * 1000000.0), If(SweepDir = "UP", 0, 1),
-            Array.IndexOf({"IMM", "EXT", "BUS"}, TrigSrc), Array.IndexOf({"POS", "NEG", "EITH"}, TrigSlope),
+            If(ver = 1, 0, Array.IndexOf({"IMM", "EXT", "BUS"}, TrigSrc)), Array.IndexOf({"POS", "NEG", "EITH"}, TrigSlope),
             If(Running And Not WaitingTrig, 16, 0), If(Running And WaitingTrig, 16, 0)}
         Return NumList(New List(Of Double)(f))
     End Function

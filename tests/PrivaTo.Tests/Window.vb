@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Threading
 
 ''' <summary>
@@ -42,6 +43,32 @@ Public Class Window
         Pump(50)
         Return Synth
     End Function
+
+    ''' <summary>
+    ''' Plugs in one synthesizer stand-in on COM5, starts the window and opens it with the OPEN button.
+    ''' </summary>
+    Public Function Open(Optional ByVal model As String = "2240", Optional ByVal firmware As String = "2.50 r4.8", Optional ByVal cal As Integer = 0) As SynthStandIn.Synthesizer
+        Dim dev As SynthStandIn.Synthesizer = Plug("COM5", model, "100001", firmware, cal)
+        Start().Button_ReMap.PerformClick()
+        Assert.Equal("REFRESH", Synth.Button_ReMap.Text)
+        Return dev
+    End Function
+
+    ''' <summary>
+    ''' Raises one of a control's protected On... event methods, as a user's key, click or focus does.
+    ''' </summary>
+    Public Shared Sub Raise(ByVal target As Object, ByVal method As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+    End Sub
+
+    ''' <summary>
+    ''' Types text into a field and presses Enter.
+    ''' </summary>
+    Public Shared Sub Type(ByVal field As Control, ByVal text As String)
+        field.Text = text
+        Raise(field, "OnKeyUp", New KeyEventArgs(Keys.D0))
+        Raise(field, "OnKeyUp", New KeyEventArgs(Keys.Enter))
+    End Sub
 
     ''' <summary>
     ''' Runs the message loop for ms milliseconds, so timers tick.
