@@ -13,7 +13,7 @@ Module Program
         Next
         Dim dev As New Synthesizer(opt("--port"), opt("--model"), opt("--serial"), opt("--firmware"), Convert.ToInt32(opt("--cal"), 16))
         dev.Start()
-        Console.WriteLine("TALDAVEX-T" & dev.Model & "#" & dev.Serial & " on " & dev.Port & " in " & Synthesizer.PortFolder)
+        Console.WriteLine("TALDAVEX-T" & dev.Model & "#" & dev.Serial & " on " & dev.Port & " in " & System.Management.ManagementClass.PortFolder)
         AddHandler Console.CancelKeyPress, Sub() dev.Stop()
         Dim line As String = Console.ReadLine()
         While line IsNot Nothing

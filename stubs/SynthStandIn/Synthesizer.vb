@@ -6,6 +6,7 @@
 ' know. A test can run it inside its own process.
 Imports System.Globalization
 Imports System.IO
+Imports System.Management
 Imports System.Runtime.InteropServices
 Imports System.Text
 Imports System.Threading
@@ -75,14 +76,6 @@ Public Class Synthesizer
         Me.Cal = cal
     End Sub
 
-    Public Shared ReadOnly Property PortFolder() As String
-        Get
-            Dim folder As String = Environment.GetEnvironmentVariable("PRIVATO_PORTS")
-            If String.IsNullOrEmpty(folder) Then folder = Path.Combine(Path.GetTempPath(), "privato-ports")
-            Return folder
-        End Get
-    End Property
-
     Public Sub Start()
         Stopping = False
         OpenPort()
@@ -112,15 +105,15 @@ Public Class Synthesizer
         cfmakeraw(termios)
         tcsetattr(Slave, 0, termios)
 
-        Directory.CreateDirectory(PortFolder)
-        Dim link As String = Path.Combine(PortFolder, Port)
+        Directory.CreateDirectory(ManagementClass.PortFolder)
+        Dim link As String = Path.Combine(ManagementClass.PortFolder, Port)
         File.Delete(link)
         If symlink(slavePath, link) <> 0 Then Throw New IOException("cannot publish " & link)
         File.WriteAllText(link & ".pnp", "USB\VID_1EBA&PID_" & Model & "\" & Serial)
     End Sub
 
     Private Sub ClosePort()
-        Dim link As String = Path.Combine(PortFolder, Port)
+        Dim link As String = Path.Combine(ManagementClass.PortFolder, Port)
         File.Delete(link & ".pnp")
         File.Delete(link)
         If Slave >= 0 Then close(Slave)

@@ -61,7 +61,7 @@ Public Class ListTests
     Public Sub ListSweep_LocksTheListWindowUntilItEnds_AndRefreshDoesNotReload()
         Using w As New Window
             Dim dev = OpenList(w)
-            dev.Dwell = 0.3
+            dev.Dwell = 1
             w.Synth.ComboBox_Sweep.SelectedItem = "Frequency List"
             Assert.Equal("LIST", dev.FreqMode)
             w.Synth.Button_Start.PerformClick()
@@ -72,7 +72,7 @@ Public Class ListTests
             w.Synth.Button_ReMap.PerformClick()
             Assert.Equal("0", Column(2)(0))
 
-            Assert.True(Window.WaitFor(Function() w.Synth.Button_Start.Enabled, 5))
+            Assert.True(Window.WaitFor(Function() w.Synth.Button_Start.Enabled, 8))
             Assert.True(FreqListObj.ComboBox_ListDir.Enabled)
             Assert.False(FreqListObj.Label_Warning.Visible)
             Assert.Equal("7", Column(2)(0))

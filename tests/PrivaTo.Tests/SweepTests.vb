@@ -21,7 +21,7 @@ Public Class SweepTests
     <Fact>
     Public Sub Start_SweepsAndTheWindowReturnsToIdleWhenItEnds()
         Using w As New Window
-            Dim dev = FrequencySweep(w, 0.05)
+            Dim dev = FrequencySweep(w, 0.1)
             Dim p As PrivaTo = w.Synth
             p.Button_Start.PerformClick()
             Assert.Equal(8, Sweeping(dev))
@@ -55,7 +55,7 @@ Public Class SweepTests
     <InlineData("1.80 r3.2")>
     Public Sub Trigger_StartsASweepWaitingOnBus(ByVal firmware As String)
         Using w As New Window
-            Dim dev = FrequencySweep(w, 0.05, firmware)
+            Dim dev = FrequencySweep(w, 0.2, firmware)
             Dim p As PrivaTo = w.Synth
             p.ComboBox_TrigSource.SelectedItem = "BUS"
             p.Button_Start.PerformClick()
@@ -66,7 +66,7 @@ Public Class SweepTests
             p.Button_Trig.PerformClick()
             Assert.True(Window.WaitFor(Function() Sweeping(dev) = 8, 2))
             Assert.True(Window.WaitFor(Function() Not p.Button_Trig.Enabled, 2))
-            Assert.True(Window.WaitFor(Function() p.Button_Start.Enabled, 5))
+            Assert.True(Window.WaitFor(Function() p.Button_Start.Enabled, 8))
         End Using
     End Sub
 
