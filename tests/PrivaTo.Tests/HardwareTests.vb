@@ -85,9 +85,8 @@ Public Class HardwareTests
     <Fact>
     Public Sub Refresh_ShowsAChangeMadeOnTheDevice()
         Using w As New Window
-            Dim dev = w.Plug("COM5", "2240", "100001")
-            Dim p As PrivaTo = w.Start()
-            p.Button_ReMap.PerformClick()
+            Dim dev = w.Open()
+            Dim p As PrivaTo = w.Synth
             dev.Pow = 7.5
             dev.Outp = True
             p.Button_ReMap.PerformClick()
@@ -99,9 +98,8 @@ Public Class HardwareTests
     <Fact>
     Public Sub Close_DisablesTheControls_AndFreesThePort()
         Using w As New Window
-            w.Plug("COM5", "2240", "100001")
-            Dim p As PrivaTo = w.Start()
-            p.Button_ReMap.PerformClick()
+            w.Open()
+            Dim p As PrivaTo = w.Synth
             p.CloseToolStripMenuItem.PerformClick()
             Assert.Equal("OPEN", p.Button_ReMap.Text)
             Assert.Null(CurrSynth.SynthObj)
@@ -114,10 +112,8 @@ Public Class HardwareTests
     <Fact>
     Public Sub Unplug_OfTheOpenSynthesizer_ClosesItAndDisablesTheControls()
         Using w As New Window
-            w.Plug("COM5", "2240", "100001")
-            Dim p As PrivaTo = w.Start()
-            p.Button_ReMap.PerformClick()
-            w.Devices(0).Stop()
+            w.Open().Stop()
+            Dim p As PrivaTo = w.Synth
             Assert.True(Window.WaitFor(Function() Not p.CheckBox_Remote.Enabled, 7))
             Assert.Equal("OPEN", p.Button_ReMap.Text)
             Assert.Null(CurrSynth.SynthObj)
