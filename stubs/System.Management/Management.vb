@@ -1,9 +1,11 @@
 ' Stand-in for WMI's Win32_SerialPort (System.Management), which Mono does not serve. It lists the
 ' serial ports found in one folder: $PRIVATO_PORTS, or privato-ports in the temp folder. Each port
-' is a tty, or a link to one, named like COM5, with its PNPDeviceID in COM5.pnp beside it. A port's
-' Status is "OK" while its tty is there. Only the members PrivaTo calls are here.
+' is a tty, or a link to one, named like COM5, with its PNPDeviceID in COM5.pnp beside it. A port
+' whose tty is gone (its stand-in was killed) is left out, as Windows drops a pulled USB serial
+' port; the others report Status "OK". Only the members PrivaTo calls are here.
 Imports System.Collections
 Imports System.IO
+Imports System.Runtime.InteropServices
 
 Namespace System.Management
 
@@ -29,11 +31,13 @@ Namespace System.Management
                 Array.Sort(pnps)
                 For Each pnp As String In pnps
                     Dim port As String = Path.Combine(PortFolder, Path.GetFileNameWithoutExtension(pnp))
+                    ' access() follows the link, so a link to a closed pty fails here.
+                    If access(port, 0) <> 0 Then Continue For
                     Try
                         Dim obj As New ManagementObject
                         obj.Properties("DeviceID") = Path.GetFileName(port)
                         obj.Properties("PNPDeviceID") = File.ReadAllText(pnp).Trim()
-                        obj.Properties("Status") = If(File.Exists(port), "OK", "Error")
+                        obj.Properties("Status") = "OK"
                         ports.Add(obj)
                     Catch ex As IOException
                         ' The port went away while it was being read.
@@ -41,6 +45,9 @@ Namespace System.Management
                 Next
             End If
             Return New ManagementObjectCollection(ports)
+        End Function
+
+        <DllImport("libc")> Private Shared Function access(ByVal path As String, ByVal mode As Integer) As Integer
         End Function
     End Class
 
