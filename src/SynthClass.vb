@@ -630,13 +630,13 @@ Public Class SynthClass
         Dim errcode As Int32
 
         errcode = SynthSerial.ReadComPort(m_Handle, "stat:oper:cond?", resp)
-        ' A reply starting with "#H" is read as hex, but only the two characters after the prefix
-        ' are parsed, so "#H1F" gives 31. Any other non-empty reply is parsed as decimal. An empty
+        ' A reply starting with "#H" is read as hex, the four characters after the prefix, so
+        ' "#H0120" gives 288. Any other non-empty reply is parsed as decimal. An empty
         ' reply leaves val unchanged. errcode from the read is returned whatever the parse does.
         If Mid(resp, 1, 2) = "#H" Then
             ' first case: value is an 4 digit HEX readback; return a ushort
-            ' from the second character of the string and convert to an int
-            val = Convert.ToUInt16(Mid(resp, 3, 2), 16)
+            ' from the third character of the string and convert to an int
+            val = Convert.ToUInt16(Mid(resp, 3, 4), 16)
         ElseIf resp <> "" Then
             val = CShort(resp)
         End If

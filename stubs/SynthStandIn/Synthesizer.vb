@@ -235,7 +235,7 @@ Public Class Synthesizer
             Case "SWE:DIR" : Return SweepDir
             Case "TRIG:SOUR" : Return TrigSrc
             Case "TRIG:SLOP" : Return TrigSlope
-            Case "STAT:OPER:COND" : Return ((If(Running And Not WaitingTrig, 8, 0)) Or If(Running And WaitingTrig, 32, 0)).ToString()
+            Case "STAT:OPER:COND" : Return "#H" & ((If(Running And Not WaitingTrig, 8, 0)) Or If(Running And WaitingTrig, 32, 0)).ToString("X4")
             Case "DIAG:GFS" : Return FullState()
             Case "DIAG:COMP" : Return CompMode
             Case "DIAG:LISTREV" : Return ListRev.ToString()

@@ -15,7 +15,7 @@ Public Class SweepTests
     End Function
 
     Private Function Sweeping(ByVal dev As SynthStandIn.Synthesizer) As Integer
-        Return CInt(dev.Handle("stat:oper:cond?"))
+        Return Convert.ToInt32(dev.Handle("stat:oper:cond?").Substring(2), 16)
     End Function
 
     <Fact>
