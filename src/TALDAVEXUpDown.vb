@@ -13,15 +13,15 @@ Public Class TALDAVEXUpDown
     Private Const m_DesignBorderWidth = 5
     '*************************** Storage for primary property values ***
     Private m_Value As Double
-    Private m_Increment As Double
-    Private m_Resolution As Double
-    Private m_Minimum As Double
-    Private m_Maximum As Double
-    Private m_DisplayFormat As String
-    Private m_DisplayScale As Double
-    Private m_ErrorBackColor As Color
+    Private m_Increment As Double = m_def_Increment
+    Private m_Resolution As Double = m_def_Resolution
+    Private m_Minimum As Double = m_def_Minimum
+    Private m_Maximum As Double = m_def_Maximum
+    Private m_DisplayFormat As String = m_def_DisplayFormat
+    Private m_DisplayScale As Double = m_def_DisplayScale
+    Private m_ErrorBackColor As Color = m_def_ErrorBackColor
     Private m_NormalBackColor As Color
-    Private m_def_ErrorBackColor As Color = Color.Yellow
+    Private Shared m_def_ErrorBackColor As Color = Color.Yellow
     Private m_def_NormalBackColor As Color = Color.White
     Private InUpdate As Boolean
     Private InUpdateVal As Boolean
@@ -210,23 +210,17 @@ Public Class TALDAVEXUpDown
     End Property
 
     ''' <summary>
-    ''' Runs after construction, so Minimum, Maximum, Resolution, Increment, DisplayFormat and
-    ''' DisplayScale set before Load are reset to the defaults here.
+    ''' Runs after construction; Minimum, Maximum, Resolution, Increment, DisplayFormat,
+    ''' DisplayScale and ErrorBackColor start at their defaults when declared, so what the host set
+    ''' before Load stays.
     ''' </summary>
     Private Sub TALDAVEXUpDown_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         TALDAVEXUpDown_Resize()
         InUpdate = True                  'Avoid infinite loop from changing
         InUpdateVal = False
         IsBeingModified = False
-        m_DisplayFormat = m_def_DisplayFormat
-        m_DisplayScale = m_def_DisplayScale
-        m_ErrorBackColor = m_def_ErrorBackColor
         m_NormalBackColor = m_def_NormalBackColor
         m_BorderWidth = m_DesignBorderWidth
-        m_Minimum = m_def_Minimum
-        m_Maximum = m_def_Maximum
-        m_Resolution = m_def_Resolution
-        m_Increment = m_def_Increment
         TextField_1.Text = "1.0"
         ' Must follow the text assignment above, whose TextChanged clears this flag.
         RefreshTextField = True          'Do not refresh if only the text field changes

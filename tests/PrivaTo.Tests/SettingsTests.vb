@@ -70,6 +70,20 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub UpDown_KeepsWhatItsHostSetBeforeItLoads()
+        Using f As New Form
+            Dim u As New TALDAVEXUpDown With {.Enable = True, .Maximum = 100, .Increment = 10, .DisplayFormat = "###0", .DisplayScale = 10, .ErrorBackColor = Color.Red}
+            f.Controls.Add(u)
+            f.Show()
+            u.Value = 50
+            u.UpButton.PerformClick()
+            Assert.Equal("6", u.TextField_1.Text)
+            u.Value = 1000
+            Assert.Equal(Color.Red, u.TextField_1.BackColor)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SweepFrequencies_ReachTheDevice()
         Using w As New Window
             Dim dev = w.Open()
