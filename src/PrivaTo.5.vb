@@ -28,11 +28,11 @@ Partial Public Class PrivaTo
 
         ' Create local variables.
         Dim PRet1 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_FAILED_TO_WRITE_DEVICE
-        ' Each result starts as a write failure, so a result that no branch assigns keeps that
-        ' value.
+        ' The first two results start as a write failure, so a mode that no branch knows shows the
+        ' error colour; the third and fourth start as success, since not every branch sends them.
         Dim Pret2 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_FAILED_TO_WRITE_DEVICE
-        Dim Pret3 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_FAILED_TO_WRITE_DEVICE
-        Dim Pret4 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_FAILED_TO_WRITE_DEVICE
+        Dim Pret3 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_OK
+        Dim Pret4 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_OK
 
         ' Process mode.
         If (ComboBox_Sweep.Text = "No Sweep") Then
@@ -146,7 +146,7 @@ Partial Public Class PrivaTo
         End If
         
         ' Process error.
-        If ((PRet1 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (Pret2 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK)) Then
+        If ((PRet1 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (Pret2 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (Pret3 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (Pret4 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK)) Then
             Me.ComboBox_Sweep.BackColor = m_ErrorBackColor
         Else
             If (Me.ComboBox_Sweep.BackColor <> m_NormalBackColor) Then
@@ -689,6 +689,7 @@ Partial Public Class PrivaTo
                     If (mSplitArray(1).Contains("1EBA")) Then
                         ' The length check keeps Substring(13, 4) from throwing on a shorter
                         ' second part.
+                        ProdID = ""
                         If (mSplitArray(1).Length >= 17) Then ' VID_1EBA&PID_XXXX&REV_XXXX
                             ProdID = mSplitArray(1).Substring(13, 4)
                         End If
