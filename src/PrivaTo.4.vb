@@ -7,12 +7,13 @@ Partial Public Class PrivaTo
     ''' </summary>
     Private Sub PrivaTo_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The log is written only when USELOGFILE is set, and each load replaces the previous
-        ' file.
+        ' file. It goes to the user's temp folder, which needs no administrator rights.
         If (USELOGFILE) Then
-            If (System.IO.File.Exists("c:\Windows\TALDAVEXSynth.log")) Then
-                System.IO.File.Delete("c:\Windows\TALDAVEXSynth.log")
+            Dim LogFile As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "TALDAVEXSynth.log")
+            If (System.IO.File.Exists(LogFile)) Then
+                System.IO.File.Delete(LogFile)
             End If
-            oWrite = System.IO.File.CreateText("c:\Windows\TALDAVEXSynth.log")
+            oWrite = System.IO.File.CreateText(LogFile)
             If (oWrite Is Nothing) Then
                 Console.WriteLine("Error to open file TALDAVEXSynth.log for writing")
             End If
@@ -799,6 +800,10 @@ Partial Public Class PrivaTo
 
         If (CheckBox_Cont.CheckState = System.Windows.Forms.CheckState.Checked) Then
             Retval = CurrSynth.SynthObj.InitiateContinuous(True)
+            If (Retval <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Then
+                Call RefreshAllAttributes()
+                Exit Sub
+            End If
 
             ' DISABLE THE SWEPT PARAMETERS
             If ((ComboBox_Sweep.Text = "Frequency Sweep") Or _
