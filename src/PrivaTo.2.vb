@@ -67,6 +67,7 @@ Private Function MapHardware()
                 If (vArray(0) = "USB") And (vArray(1).Contains("1EBA")) Then
                     'okay, we have a 1EBA. should be one of our synths..
                     'next char after 1EBA will 1EBA will be '_"... then we will nee to skip 1EBA_ to get to xxxx to get model
+                    Name = ""
                     If (vArray(1).Length >= 17) Then
                         ' The four model characters start at index 13, so the length check above
                         ' is needed to avoid a Substring exception.

@@ -444,7 +444,7 @@ Partial Public Class PrivaTo
         Else
 
             ' Latest Firmware.  Correct status byte.
-            If uVal <> 0 And (FS.OPER_TRIG_WAIT And &H10) <> 0 Then
+            If FS.TrigSrc <> 0 And (FS.OPER_TRIG_WAIT And &H10) <> 0 Then
                 Button_Trig.Enabled = True
             Else
                 Button_Trig.Enabled = False

@@ -510,9 +510,10 @@ Public Class SynthClass
     End Function
     Public Function GetPowerSweepMode(ByRef mode As Int32) As Int32
         Dim resp As String = ""
-        ' Both "CW" and "FIX" map to CW, and any other reply leaves mode unchanged. With no Return
-        ' statement the function always returns 0, even when the read fails.
-        If SynthSerial.ReadComPort(m_Handle, "POW:MODE?", resp) = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OK Then
+        ' Both "CW" and "FIX" map to CW. A failed read returns its error code; any other reply
+        ' leaves mode unchanged and returns TALDAVEX_ERR_BAD_FORMAT.
+        Dim errcode As Int32 = SynthSerial.ReadComPort(m_Handle, "POW:MODE?", resp)
+        If errcode = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OK Then
             If resp = "CW" Then
                 mode = PowSweepMode.CW
             ElseIf resp = "SWE" Then
@@ -521,8 +522,11 @@ Public Class SynthClass
                 mode = PowSweepMode.CW
             ElseIf resp = "LIST" Then
                 mode = PowSweepMode.List
+            Else
+                errcode = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_ERR_BAD_FORMAT
             End If
         End If
+        Return errcode
     End Function
     Public Function SetPowerSweepMode(ByVal mode As Int32) As Int32
         If mode = PowSweepMode.CW Then
@@ -537,8 +541,9 @@ Public Class SynthClass
     End Function
     Public Function GetFreqSweepMode(ByRef mode As Int32) As Int32
         Dim resp As String = ""
-        ' Uses the same mapping and always-0 return as GetPowerSweepMode.
-        If SynthSerial.ReadComPort(m_Handle, "FREQ:MODE?", resp) = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OK Then
+        ' Uses the same mapping and return codes as GetPowerSweepMode.
+        Dim errcode As Int32 = SynthSerial.ReadComPort(m_Handle, "FREQ:MODE?", resp)
+        If errcode = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OK Then
             If resp = "CW" Then
                 mode = FreqSweepMode.CW
             ElseIf resp = "SWE" Then
@@ -547,8 +552,11 @@ Public Class SynthClass
                 mode = FreqSweepMode.CW
             ElseIf resp = "LIST" Then
                 mode = FreqSweepMode.List
+            Else
+                errcode = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_ERR_BAD_FORMAT
             End If
         End If
+        Return errcode
     End Function
     Public Function SetFreqSweepMode(ByVal mode As Int32) As Int32
         If mode = FreqSweepMode.CW Then
@@ -711,8 +719,8 @@ Public Class SynthClass
     ''' <summary>
     ''' Parses the *IDN? reply. SwRev comes from the field after the third comma, up to the first
     ''' space or lowercase "r". FpgaRev comes from the first dot after that. For "A,B,C,2.10 r1.4"
-    ''' this gives SwRev 2.1 and FpgaRev 1.4. The function returns 0 even when the *IDN? read itself
-    ''' failed, and returns -33 only when a field does not parse.
+    ''' this gives SwRev 2.1 and FpgaRev 1.4. The function returns the *IDN? read's error code, and
+    ''' -33 when a field does not parse.
     ''' </summary>
     Public Function GetFirmwareRev() As Int32
         Dim resp As String = ""
@@ -803,7 +811,7 @@ com34:
         If cntr < maxlen Then GoTo com34
 
 com32:
-        Return 0
+        Return errcode
     End Function
 
     Public Function GetFreqList(ByRef freqlist As String) As Int32

@@ -102,6 +102,7 @@ Module SynthSerial
         ' CreateFile reports failure as INVALID_HANDLE_VALUE (-1), so both that value and zero
         ' are rejected.
         If (handle = 0 Or handle.ToInt32() = -1) Then
+            err = Marshal.GetLastWin32Error()
             If USELOGFILE Then oWrite.WriteLine("CreateFile failed, err=" & CStr(err))
             Return TALDAVEX_ERROR_CODES.TALDAVEX_OPEN_DEVICE_FAILED
         End If
@@ -110,6 +111,7 @@ Module SynthSerial
 
         Dim success1 As Boolean = GetCommTimeouts(handle, Timeout)
         If Not (success1) Then
+            CloseHandle(handle)
             Return TALDAVEX_ERROR_CODES.TALDAVEX_GET_DEVICE_SETTING_FAILED
         End If
 
@@ -130,6 +132,7 @@ Module SynthSerial
         Timeout.WriteTotalTimeoutMultiplier = 0
         success = SetCommTimeouts(handle, Timeout)
         If Not (success) Then
+            CloseHandle(handle)
             Return TALDAVEX_ERROR_CODES.TALDAVEX_SET_DEVICE_SETTING_FAILED
         End If
         OpenComPort = TALDAVEX_ERROR_CODES.TALDAVEX_OK
