@@ -42,7 +42,7 @@ Partial Class PrivaTo
     Friend WithEvents SweepUpDown As TALDAVEXUpDown
     Friend WithEvents DwellTimeUpDown As TALDAVEXUpDown
     Friend WithEvents ShowSweepParametersToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents AouToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents AboutToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents Button_Trig As Button
     Friend WithEvents Timer_PollDevice As Timer
     Friend WithEvents LabelSlope As Label

@@ -51,7 +51,7 @@ Partial Class PrivaTo
         Me.OnToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
         Me.FrequencyListToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ShowSweepParametersToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.AouToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.AboutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.TimerSweep = New System.Windows.Forms.Timer(Me.components)
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
         Me.Button_Trig = New System.Windows.Forms.Button()
@@ -346,7 +346,7 @@ Partial Class PrivaTo
         '
         'ContextMenuStrip1
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RemapHardwareToolStripMenuItem, Me.OpenToolStripMenuItem, Me.RefreshToolStripMenuItem, Me.CloseToolStripMenuItem, Me.T2100_Compatible, Me.SetDwellStepToolStripMenuItem, Me.OutputBlankingToolStripMenuItem, Me.TempCompensationToolStripMenuItem, Me.FrequencyListToolStripMenuItem, Me.ShowSweepParametersToolStripMenuItem, Me.AouToolStripMenuItem})
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.RemapHardwareToolStripMenuItem, Me.OpenToolStripMenuItem, Me.RefreshToolStripMenuItem, Me.CloseToolStripMenuItem, Me.T2100_Compatible, Me.SetDwellStepToolStripMenuItem, Me.OutputBlankingToolStripMenuItem, Me.TempCompensationToolStripMenuItem, Me.FrequencyListToolStripMenuItem, Me.ShowSweepParametersToolStripMenuItem, Me.AboutToolStripMenuItem})
         Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
         Me.ContextMenuStrip1.Size = New System.Drawing.Size(194, 246)
         '
@@ -447,11 +447,11 @@ Partial Class PrivaTo
         Me.ShowSweepParametersToolStripMenuItem.Size = New System.Drawing.Size(193, 22)
         Me.ShowSweepParametersToolStripMenuItem.Text = "Show Sweep Parameters"
         '
-        'AouToolStripMenuItem
+        'AboutToolStripMenuItem
         '
-        Me.AouToolStripMenuItem.Name = "AouToolStripMenuItem"
-        Me.AouToolStripMenuItem.Size = New System.Drawing.Size(193, 22)
-        Me.AouToolStripMenuItem.Text = "About"
+        Me.AboutToolStripMenuItem.Name = "AboutToolStripMenuItem"
+        Me.AboutToolStripMenuItem.Size = New System.Drawing.Size(193, 22)
+        Me.AboutToolStripMenuItem.Text = "About"
         '
         'PictureBox1
         '

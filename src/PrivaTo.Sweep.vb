@@ -627,7 +627,7 @@ Partial Public Class PrivaTo
 
     End Sub
 
-    Private Sub AouToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AouToolStripMenuItem.Click
+    Private Sub AboutToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutToolStripMenuItem.Click
         Dim AboutForm As New frmAbout
         AboutForm.Show()
         AboutForm.BringToFront()

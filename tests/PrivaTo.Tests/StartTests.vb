@@ -18,7 +18,7 @@ Public Class StartTests
     <Fact>
     Public Sub About_Opens()
         Using w As New Window
-            w.Start().AouToolStripMenuItem.PerformClick()
+            w.Start().AboutToolStripMenuItem.PerformClick()
             Assert.True(Application.OpenForms.OfType(Of frmAbout).Single().Visible)
         End Using
     End Sub
