@@ -328,7 +328,7 @@ Partial Public Class PrivaTo
     ''' <summary>
     ''' Sends remote or local, then rereads so the box shows the state the unit reports.
     ''' </summary>
-    Private Sub CheckBox_RemoteLocalLockout_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_Remote.CheckedChanged
+    Private Sub CheckBox_Remote_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox_Remote.CheckedChanged
         ' HANDLE ON CLICK EVENT
         If (CurrSynth.SynthObj Is Nothing Or InUpdate) Then
             Exit Sub

@@ -30,9 +30,9 @@ Partial Public Class PrivaTo
         Dim PRet1 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_FAILED_TO_WRITE_DEVICE
         ' The first two results start as a write failure, so a mode that no branch knows shows the
         ' error colour; the third and fourth start as success, since not every branch sends them.
-        Dim Pret2 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_FAILED_TO_WRITE_DEVICE
-        Dim Pret3 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_OK
-        Dim Pret4 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_OK
+        Dim PRet2 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_FAILED_TO_WRITE_DEVICE
+        Dim PRet3 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_OK
+        Dim PRet4 As TALDAVEX_ERROR_CODES = TALDAVEX_ERROR_CODES.TALDAVEX_OK
 
         ' Process mode.
         If (ComboBox_Sweep.Text = "No Sweep") Then
@@ -40,7 +40,7 @@ Partial Public Class PrivaTo
             ' Each branch first returns both sweeps to mode 1 before selecting the one it needs.
             ' This keeps a mode left over from the previous selection from staying active.
             PRet1 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            Pret2 = CurrSynth.SynthObj.SetFreqSweepMode(1)
+            PRet2 = CurrSynth.SynthObj.SetFreqSweepMode(1)
             Me.Button_Start.Enabled = False
             Me.Button_Stop.Enabled = False
             Me.FrequencyUpDown.Enabled = True
@@ -49,8 +49,8 @@ Partial Public Class PrivaTo
         ElseIf (ComboBox_Sweep.Text = "Frequency Sweep") Then
 
             PRet1 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            Pret3 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            Pret2 = CurrSynth.SynthObj.SetFreqSweepMode(2)
+            PRet3 = CurrSynth.SynthObj.SetFreqSweepMode(1)
+            PRet2 = CurrSynth.SynthObj.SetFreqSweepMode(2)
             Me.FrequencyUpDown.Enabled = False
             If (Me.PowerUpDown.Enable = False) Then
                 Me.PowerUpDown.Enable = True
@@ -71,8 +71,8 @@ Partial Public Class PrivaTo
         ElseIf (ComboBox_Sweep.Text = "Power Sweep") Then
 
             PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            Pret2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            Pret3 = CurrSynth.SynthObj.SetPowerSweepMode(2)
+            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
+            PRet3 = CurrSynth.SynthObj.SetPowerSweepMode(2)
             Me.PowerUpDown.Enabled = False
             If (Me.FrequencyUpDown.Enable = False) Then
                 Me.FrequencyUpDown.Enable = True
@@ -91,8 +91,8 @@ Partial Public Class PrivaTo
         ElseIf (ComboBox_Sweep.Text = "Frequency List") Then
 
             PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            Pret2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            Pret3 = CurrSynth.SynthObj.SetFreqSweepMode(3)
+            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
+            PRet3 = CurrSynth.SynthObj.SetFreqSweepMode(3)
             Me.FrequencyUpDown.Enabled = False
             Me.PowerUpDown.Enable = True
             If (Me.CheckBox_Cont.Checked = True) Then
@@ -109,8 +109,8 @@ Partial Public Class PrivaTo
         ElseIf (ComboBox_Sweep.Text = "Power List") Then
 
             PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            Pret2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            Pret3 = CurrSynth.SynthObj.SetPowerSweepMode(4)
+            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
+            PRet3 = CurrSynth.SynthObj.SetPowerSweepMode(4)
             Me.FrequencyUpDown.Enabled = True
             Me.PowerUpDown.Enabled = False
             If (Me.CheckBox_Cont.Checked = True) Then
@@ -127,9 +127,9 @@ Partial Public Class PrivaTo
         ElseIf (ComboBox_Sweep.Text = "Frequency+Power List") Then
 
             PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            Pret2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            Pret3 = CurrSynth.SynthObj.SetFreqSweepMode(3)
-            Pret4 = CurrSynth.SynthObj.SetPowerSweepMode(4)
+            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
+            PRet3 = CurrSynth.SynthObj.SetFreqSweepMode(3)
+            PRet4 = CurrSynth.SynthObj.SetPowerSweepMode(4)
             Me.FrequencyUpDown.Enabled = False
             Me.PowerUpDown.Enabled = False
             If (Me.CheckBox_Cont.Checked = True) Then
@@ -146,7 +146,7 @@ Partial Public Class PrivaTo
         End If
         
         ' Process error.
-        If ((PRet1 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (Pret2 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (Pret3 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (Pret4 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK)) Then
+        If ((PRet1 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (PRet2 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (PRet3 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Or (PRet4 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK)) Then
             Me.ComboBox_Sweep.BackColor = m_ErrorBackColor
         Else
             If (Me.ComboBox_Sweep.BackColor <> m_NormalBackColor) Then
@@ -316,13 +316,13 @@ Partial Public Class PrivaTo
         Me.RefreshAllAttributes()
 
     End Sub
-    Private Sub ComboBox_Slope_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_TrigSlope.SelectedIndexChanged
+    Private Sub ComboBox_TrigSlope_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_TrigSlope.SelectedIndexChanged
         Me.Process_TrigSlope()
     End Sub
-    Private Sub ComboBox_Slope_DropDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_TrigSlope.DropDown
+    Private Sub ComboBox_TrigSlope_DropDown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_TrigSlope.DropDown
         ComboxTrigSlopeInUpdate = True
     End Sub
-    Private Sub ComboBox_Slope_DropDownClosed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_TrigSlope.DropDownClosed
+    Private Sub ComboBox_TrigSlope_DropDownClosed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_TrigSlope.DropDownClosed
         ComboxTrigSlopeInUpdate = False
     End Sub
 
