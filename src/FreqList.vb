@@ -88,7 +88,7 @@ Public Class FreqList
             For c As Integer = 0 To 3
                 If i < cols(c).Length Then cells(c + 1) = cols(c)(i)
             Next
-            If toDouble(cells(1), hz) Then cells(1) = Format(hz / 1000000, "###0.000000")
+            If toDouble(cells(1), hz) Then cells(1) = Format(hz / CurrSynth.SynthObj.FrequencyDisplayScale, CurrSynth.SynthObj.FreqDisplayFormat)
             DataGridView_List.Rows.Add(cells)
         Next
         TextBox_Seq.Text = seq

@@ -109,25 +109,25 @@ Private Function MapHardware()
                                     mySynth.Type = SynthType.TALDAVEX_SynthT2240
 
                                     Synth2240 = New SynthClass
-                                    Synth2240.Init(1)
+                                    Synth2240.Init(SynthType.TALDAVEX_SynthT2240)
                                     mySynth.SynthObj = Synth2240
                                 ElseIf (mySynth.Model = "2220") Then
                                     mySynth.Type = SynthType.TALDAVEX_SynthT2220
 
                                     Synth2220 = New SynthClass
-                                    Synth2220.Init(2)
+                                    Synth2220.Init(SynthType.TALDAVEX_SynthT2220)
                                     mySynth.SynthObj = Synth2220
                                 ElseIf (mySynth.Model = "2100") Then
                                     mySynth.Type = SynthType.TALDAVEX_SynthT2100
 
                                     Synth2100 = New SynthClass
-                                    Synth2100.Init(3)
+                                    Synth2100.Init(SynthType.TALDAVEX_SynthT2100)
                                     mySynth.SynthObj = Synth2100
                                 ElseIf (mySynth.Model = "2270") Then
                                     mySynth.Type = SynthType.TALDAVEX_SynthT2270
 
                                     Synth2270 = New SynthClass
-                                    Synth2270.Init(4)
+                                    Synth2270.Init(SynthType.TALDAVEX_SynthT2270)
                                     mySynth.SynthObj = Synth2270
                                 End If
                             End If
@@ -232,7 +232,7 @@ Private Function ReadAllAttributes()
         'PowerRes = .1 on all
         PowerUpDown.Maximum = CurrSynth.SynthObj.MaxPowerdBm
         PowerUpDown.Minimum = CurrSynth.SynthObj.MinPowerdBm
-        PowerUpDown.Resolution = 0.1
+        PowerUpDown.Resolution = CurrSynth.SynthObj.PowerResolution
         PowerUpDown.DisplayFormat = CurrSynth.SynthObj.PowerDisplayFormat
         PowerUpDown.DisplayScale = CurrSynth.SynthObj.PowerDisplayScale
         PowerUpDown.TextField_1.BackColor = m_NormalBackColor
@@ -240,15 +240,15 @@ Private Function ReadAllAttributes()
         'Step minium of PowerRes which is .1
         PowerStepUpDown.Maximum = CurrSynth.SynthObj.MaxPowerResolutiondBm
         ' Power step can't go below the fixed 0.1 power resolution set above.
-        PowerStepUpDown.Minimum = 0.1
-        PowerStepUpDown.Resolution = 0.1
+        PowerStepUpDown.Minimum = CurrSynth.SynthObj.PowerResolution
+        PowerStepUpDown.Resolution = CurrSynth.SynthObj.PowerResolution
         PowerStepUpDown.DisplayFormat = CurrSynth.SynthObj.PowerDisplayFormat
         PowerStepUpDown.DisplayScale = CurrSynth.SynthObj.PowerDisplayScale
-        PowerStepUpDown.Increment = 0.1
+        PowerStepUpDown.Increment = CurrSynth.SynthObj.PowerResolution
         PowerStepUpDown.TextField_1.BackColor = m_NormalBackColor
 
         'swweep limits.. no need to read obj for this, always the same
-        SweepUpDown.Maximum = 4294967295 '2 pwr 32 -1
+        SweepUpDown.Maximum = UInteger.MaxValue
         SweepUpDown.Minimum = 1
         SweepUpDown.Resolution = 1
         SweepUpDown.DisplayFormat = "###0"
@@ -258,10 +258,10 @@ Private Function ReadAllAttributes()
         DwellTimeUpDown.Maximum = CurrSynth.SynthObj.MaxDwellTime
         DwellTimeUpDown.Minimum = CurrSynth.SynthObj.MinDwellTime
         ' One microsecond resolution matches the six decimal places of the display format.
-        DwellTimeUpDown.Resolution = 0.000001
-        DwellTimeUpDown.DisplayFormat = "###0.000000"
-        DwellTimeUpDown.DisplayScale = 1
-        DwellTimeUpDown.Increment = 0.000001
+        DwellTimeUpDown.Resolution = CurrSynth.SynthObj.DwellResolution
+        DwellTimeUpDown.DisplayFormat = CurrSynth.SynthObj.DwellDisplayFormat
+        DwellTimeUpDown.DisplayScale = CurrSynth.SynthObj.DwellDisplayScale
+        DwellTimeUpDown.Increment = CurrSynth.SynthObj.DwellResolution
         DwellTimeUpDown.TextField_1.BackColor = m_NormalBackColor
 
         'and this stuf ned by UserEntry..

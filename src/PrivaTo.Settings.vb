@@ -162,7 +162,7 @@ Partial Public Class PrivaTo
 
             Dim xversion As Int32
             xversion = CurrSynth.SynthObj.GetFirmwareRev()
-            If (xversion = -33) Then
+            If (xversion = TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE) Then
                 ' IF WE CAN'T GET THE SYNTH FIRMWARE REVISION
                 ' THEN OPEN WAS NOT SUCCESS. THIS HAPPEN IF WE
                 ' OPEN ALTHOUGH THE CLOSE HAS NOT FINISHED YET.

@@ -37,10 +37,10 @@ Partial Public Class PrivaTo
         ' Process mode.
         If (ComboBox_Sweep.Text = "No Sweep") Then
 
-            ' Each branch first returns both sweeps to mode 1 before selecting the one it needs.
+            ' Each branch first returns both sweeps to CW before selecting the one it needs.
             ' This keeps a mode left over from the previous selection from staying active.
-            PRet1 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            PRet2 = CurrSynth.SynthObj.SetFreqSweepMode(1)
+            PRet1 = CurrSynth.SynthObj.SetPowerSweepMode(PowSweepMode.CW)
+            PRet2 = CurrSynth.SynthObj.SetFreqSweepMode(FreqSweepMode.CW)
             Me.Button_Start.Enabled = False
             Me.Button_Stop.Enabled = False
             Me.FrequencyUpDown.Enabled = True
@@ -48,9 +48,9 @@ Partial Public Class PrivaTo
 
         ElseIf (ComboBox_Sweep.Text = "Frequency Sweep") Then
 
-            PRet1 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            PRet3 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            PRet2 = CurrSynth.SynthObj.SetFreqSweepMode(2)
+            PRet1 = CurrSynth.SynthObj.SetPowerSweepMode(PowSweepMode.CW)
+            PRet3 = CurrSynth.SynthObj.SetFreqSweepMode(FreqSweepMode.CW)
+            PRet2 = CurrSynth.SynthObj.SetFreqSweepMode(FreqSweepMode.Sweep)
             Me.FrequencyUpDown.Enabled = False
             If (Me.PowerUpDown.Enable = False) Then
                 Me.PowerUpDown.Enable = True
@@ -70,9 +70,9 @@ Partial Public Class PrivaTo
 
         ElseIf (ComboBox_Sweep.Text = "Power Sweep") Then
 
-            PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            PRet3 = CurrSynth.SynthObj.SetPowerSweepMode(2)
+            PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(FreqSweepMode.CW)
+            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(PowSweepMode.CW)
+            PRet3 = CurrSynth.SynthObj.SetPowerSweepMode(PowSweepMode.Sweep)
             Me.PowerUpDown.Enabled = False
             If (Me.FrequencyUpDown.Enable = False) Then
                 Me.FrequencyUpDown.Enable = True
@@ -90,9 +90,9 @@ Partial Public Class PrivaTo
 
         ElseIf (ComboBox_Sweep.Text = "Frequency List") Then
 
-            PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            PRet3 = CurrSynth.SynthObj.SetFreqSweepMode(3)
+            PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(FreqSweepMode.CW)
+            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(PowSweepMode.CW)
+            PRet3 = CurrSynth.SynthObj.SetFreqSweepMode(FreqSweepMode.List)
             Me.FrequencyUpDown.Enabled = False
             Me.PowerUpDown.Enable = True
             If (Me.CheckBox_Cont.Checked = True) Then
@@ -108,9 +108,9 @@ Partial Public Class PrivaTo
 
         ElseIf (ComboBox_Sweep.Text = "Power List") Then
 
-            PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            PRet3 = CurrSynth.SynthObj.SetPowerSweepMode(4)
+            PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(FreqSweepMode.CW)
+            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(PowSweepMode.CW)
+            PRet3 = CurrSynth.SynthObj.SetPowerSweepMode(PowSweepMode.List)
             Me.FrequencyUpDown.Enabled = True
             Me.PowerUpDown.Enabled = False
             If (Me.CheckBox_Cont.Checked = True) Then
@@ -126,10 +126,10 @@ Partial Public Class PrivaTo
 
         ElseIf (ComboBox_Sweep.Text = "Frequency+Power List") Then
 
-            PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(1)
-            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(1)
-            PRet3 = CurrSynth.SynthObj.SetFreqSweepMode(3)
-            PRet4 = CurrSynth.SynthObj.SetPowerSweepMode(4)
+            PRet1 = CurrSynth.SynthObj.SetFreqSweepMode(FreqSweepMode.CW)
+            PRet2 = CurrSynth.SynthObj.SetPowerSweepMode(PowSweepMode.CW)
+            PRet3 = CurrSynth.SynthObj.SetFreqSweepMode(FreqSweepMode.List)
+            PRet4 = CurrSynth.SynthObj.SetPowerSweepMode(PowSweepMode.List)
             Me.FrequencyUpDown.Enabled = False
             Me.PowerUpDown.Enabled = False
             If (Me.CheckBox_Cont.Checked = True) Then
@@ -519,9 +519,9 @@ Partial Public Class PrivaTo
 
         ' Open the device.
         If (CurrSynth.SynthObj.Open(CurrSynth.COMID) = 0) Then
-            ' A firmware revision of -33, or a failed attribute read, closes the device and drops
-            ' the object. The next Open then builds a new SynthClass.
-            If (CurrSynth.SynthObj.GetFirmwareRev() = -33) Then
+            ' A firmware revision of TALDAVEX_VALUE_OUT_OF_RANGE, or a failed attribute read, closes
+            ' the device and drops the object. The next Open then builds a new SynthClass.
+            If (CurrSynth.SynthObj.GetFirmwareRev() = TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE) Then
                 CurrSynth.SynthObj.Close()
                 CurrSynth.SynthObj = Nothing
             ElseIf (ReadAllAttributes() = False) Then

@@ -121,7 +121,7 @@ Public Class SynthClass
     Public ReadOnly Property MaxPowerResolutiondBm() As Double
         Get
             ' This is the span between the limits, not a step size: 30 - (-60) = 90 dB by default,
-            ' and 27 - (-36) = 63 dB after Init(3).
+            ' and 27 - (-36) = 63 dB for a T2100.
             Return MaxPower_dBm - MinPower_dBm
         End Get
     End Property
@@ -224,20 +224,20 @@ Public Class SynthClass
         ' Init must run before SetFrequencyStart and SetFrequencyStop. Until then MaxFreqHz is 0
         ' and every frequency fails CheckValue. A type outside 1 to 4 changes nothing. The
         ' function always returns 0.
-        If type = 1 Then
+        If type = TALDAVEXSynthCommon.SynthType.TALDAVEX_SynthT2240 Then
             MaxFreqHz = MaxFreqHzT2240
             m_FrequencyResolution = FreqResolutionT2200   ' Hz
-        ElseIf type = 2 Then
+        ElseIf type = TALDAVEXSynthCommon.SynthType.TALDAVEX_SynthT2220 Then
             MaxFreqHz = MaxFreqHzT2220
             m_FrequencyResolution = FreqResolutionT2200    ' Hz
-        ElseIf type = 3 Then
+        ElseIf type = TALDAVEXSynthCommon.SynthType.TALDAVEX_SynthT2100 Then
             MaxFreqHz = MaxFreqHzT2100
             m_FrequencyResolution = FreqResolutionT2100     ' Hz (10kHz for T2100)
-            ' Only type 3 changes the power limits, and no other branch restores the defaults of
-            ' 30 and -60 dBm.
+            ' Only the T2100 changes the power limits, and no other branch restores the defaults
+            ' of 30 and -60 dBm.
             MaxPower_dBm = MaxPowerT2100_dBm
             MinPower_dBm = MinPowerT2100_dBm
-        ElseIf type = 4 Then
+        ElseIf type = TALDAVEXSynthCommon.SynthType.TALDAVEX_SynthT2270 Then
             MaxFreqHz = MaxFreqHzT2270
             m_FrequencyResolution = FreqResolutionT2200
         End If
@@ -297,13 +297,13 @@ Public Class SynthClass
 
         ' The caller passes MHz, but the value is checked and sent in Hz, so 1500.5 MHz goes out
         ' as "freq:star 1500500000". freqStartMHz is ByRef, so the caller sees the rounded value.
-        ' Out of range returns -2 without writing to the port.
+        ' Out of range returns TALDAVEX_FREQUENCY_OUT_OF_RANGE without writing to the port.
         If CheckValue(freqStartMHz, MinFreqHz, MaxFreqHz, m_FrequencyResolution, m_DisplayScaleFreq) Then
             Dim cmd As String = "freq:star " & freqStartMHz * m_DisplayScaleFreq
             Return SynthSerial.WriteComPort(m_Handle, cmd)
         Else
             ' set a predefined value
-            Return -2
+            Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_FREQUENCY_OUT_OF_RANGE
         End If
     End Function
     Public Function GetFrequencyStart(ByRef freqStartMHz As Double) As Int32
@@ -315,8 +315,8 @@ Public Class SynthClass
 
     End Function
     ''' <summary>
-    ''' Uses the same conversion and rounding as SetFrequencyStart and also returns -2 when out of
-    ''' range.
+    ''' Uses the same conversion and rounding as SetFrequencyStart and also returns
+    ''' TALDAVEX_FREQUENCY_OUT_OF_RANGE when out of range.
     ''' </summary>
     Public Function SetFrequencyStop(ByRef freqStopMHz As Double) As Int32
         ' check that the frequency is in range
@@ -325,7 +325,7 @@ Public Class SynthClass
             Return SynthSerial.WriteComPort(m_Handle, cmd)
         Else
             ' set a predefined value
-            Return -2
+            Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_FREQUENCY_OUT_OF_RANGE
         End If
     End Function
     Public Function GetFrequencyStop(ByRef freqStopMHz As Double) As Int32
@@ -357,7 +357,7 @@ Public Class SynthClass
             Return SynthSerial.WriteComPort(m_Handle, cmd)
         Else
             ' set a predefined value
-            Return -3
+            Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_POWER_OUT_OF_RANGE
         End If
     End Function
     Public Function GetPower(ByRef pow As Double) As Int32
@@ -369,7 +369,7 @@ Public Class SynthClass
                 Return 0
             End If
         End If
-        Return -3
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_POWER_OUT_OF_RANGE
 
     End Function
 
@@ -380,7 +380,7 @@ Public Class SynthClass
             Return SynthSerial.WriteComPort(m_Handle, cmd)
         Else
             ' set a predefined value
-            Return -3
+            Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_POWER_OUT_OF_RANGE
         End If
     End Function
     Public Function GetPowerStart(ByRef powStart As Double) As Int32
@@ -391,7 +391,7 @@ Public Class SynthClass
                 Return 0
             End If
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
     End Function
     Public Function SetPowerStop(ByRef powStop As Double) As Int32
         ' check that the power value is in range.
@@ -400,7 +400,7 @@ Public Class SynthClass
             Return SynthSerial.WriteComPort(m_Handle, cmd)
         Else
             ' set a predefined value
-            Return -33
+            Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
         End If
     End Function
     Public Function GetPowerStop(ByRef powStop As Double) As Int32
@@ -411,7 +411,7 @@ Public Class SynthClass
                 Return 0
             End If
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
     End Function
     Public Function SetPowerStep(ByVal powStep As Double) As Int32
         Dim cmd As String = "pow:step " & TALDAVEXSynthCommon.dblToUnit(powStep)
@@ -425,7 +425,7 @@ Public Class SynthClass
                 Return 0
             End If
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
     End Function
 
     '----------------------------------------------------------------------------------------------------------------------------
@@ -590,7 +590,7 @@ Public Class SynthClass
                 Return 0
             End If
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
 
     End Function
     Public Function GetDirection(ByRef dir As String) As Int32
@@ -663,13 +663,13 @@ Public Class SynthClass
         ' check if the open went well or if we had problems. It might be
         ' that there's no device connected at that port.
         If SynthSerial.OpenComPort(port, ComPortHandle) <> TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OK Then
-            errcode = 19    ' routine did not execute
+            errcode = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OPEN_DEVICE_FAILED    ' routine did not execute
         Else
             ' Both 0 and -1 count as invalid handles and give error 19. m_Open is set only when a
             ' handle is kept.
             If ComPortHandle = 0 Or ComPortHandle.ToInt32() = -1 Then
                 ' something did wrong in opening the com port.
-                errcode = 19    ' routine did not execute
+                errcode = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OPEN_DEVICE_FAILED    ' routine did not execute
             Else
                 PortHandle = ComPortHandle
                 m_Open = True
@@ -720,7 +720,7 @@ Public Class SynthClass
     ''' Parses the *IDN? reply. SwRev comes from the field after the third comma, up to the first
     ''' space or lowercase "r". FpgaRev comes from the first dot after that. For "A,B,C,2.10 r1.4"
     ''' this gives SwRev 2.1 and FpgaRev 1.4. The function returns the *IDN? read's error code, and
-    ''' -33 when a field does not parse.
+    ''' TALDAVEX_VALUE_OUT_OF_RANGE when a field does not parse.
     ''' </summary>
     Public Function GetFirmwareRev() As Int32
         Dim resp As String = ""
@@ -787,7 +787,7 @@ com33:
         ' parses to 2.1.
         tmpstr = Mid(resp, rstart_field2, (cntr - rstart_field2))
         If Not TALDAVEXSynthCommon.toDouble(tmpstr, SwRev) Then
-            Return -33
+            Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
         End If
 
 com34:
@@ -801,7 +801,7 @@ com34:
             ' Note that in the future there could be different formats for the Fpga Rev.
             tmpstr = Mid(resp, (cntr - 1), 3)
             If Not TALDAVEXSynthCommon.toDouble(tmpstr, FpgaRev) Then
-                Return -33
+                Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
             End If
             GoTo com32
         End If
@@ -839,11 +839,11 @@ com32:
         Dim cmd As String = "sour:list:freq:points?"
         Dim errcode As Int32 = SynthSerial.ReadComPort(m_Handle, cmd, resp)
         If errcode = 0 Then
-            ' Returns -33 on a failed read or a non-integer reply. A failed TryParse sets points
-            ' to 0.
+            ' Returns TALDAVEX_VALUE_OUT_OF_RANGE on a failed read or a non-integer reply. A failed
+            ' TryParse sets points to 0.
             If Int32.TryParse(resp, points) Then Return 0
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
     End Function
     Public Function GetPowListPoints(ByRef points As Int32) As Int32
         Dim resp As String = ""
@@ -852,7 +852,7 @@ com32:
         If errcode = 0 Then
             If Int32.TryParse(resp, points) Then Return 0
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
     End Function
     Public Function GetOutpListPoints(ByRef points As Int32) As Int32
         Dim resp As String = ""
@@ -861,7 +861,7 @@ com32:
         If errcode = 0 Then
             If Int32.TryParse(resp, points) Then Return 0
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
     End Function
     Public Function GetDwellListPoints(ByRef points As Int32) As Int32
         Dim resp As String = ""
@@ -871,7 +871,7 @@ com32:
         If errcode = 0 Then
             If Int32.TryParse(resp, points) Then Return 0
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
     End Function
     Public Function GetSeqPoints(ByRef points As Int32) As Int32
         Dim resp As String = ""
@@ -880,7 +880,7 @@ com32:
         If errcode = 0 Then
             If Int32.TryParse(resp, points) Then Return 0
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
     End Function
     Public Function GetSeqList(ByRef seqlist As String) As Int32
         Dim cmd As String = "sour:list:seq?"
@@ -918,6 +918,6 @@ com32:
         If errcode = 0 Then
             If UInt32.TryParse(resp, cnt) Then Return 0
         End If
-        Return -33
+        Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
     End Function
 End Class

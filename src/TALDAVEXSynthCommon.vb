@@ -57,8 +57,8 @@ Friend Module TALDAVEXSynthCommon
     End Enum
 
     ''' <summary>
-    ''' The modes SetPowerSweepMode and SetFreqSweepMode take, with the values Process_SweepMode
-    ''' passes: 1 CW, 2 sweep, 4 power list and 3 frequency list.
+    ''' The modes SetPowerSweepMode and SetFreqSweepMode take, with their values: 1 CW, 2 sweep,
+    ''' 4 power list and 3 frequency list.
     ''' </summary>
     Public Enum PowSweepMode As Integer
         CW = TALDAVEX_Sweep_Mode_Enum.TALDAVEX_Sweep_Mode_CW
