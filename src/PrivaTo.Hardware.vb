@@ -13,7 +13,6 @@ Partial Public Class PrivaTo
 ''' path, including when no synthesizer is found.
 ''' </summary>
 Private Function MapHardware()
-        Dim Tmp As String
         Dim PNPDeviceID As String
         Dim vArray() As String
         Dim ManagementClass As New ManagementClass("Win32_SerialPort")
@@ -137,8 +136,7 @@ Private Function MapHardware()
                         SynthList(NumSynthList) = mySynth
                         NumSynthList += 1
 
-                        Tmp = ManagementObject("PNPDeviceID").ToString()
-                        System.Console.WriteLine("PNPDeviceID=" & Tmp)
+                        System.Console.WriteLine("PNPDeviceID=" & PNPDeviceID)
                     End If
                 End If
             End If

@@ -25,8 +25,8 @@ Partial Public Class PrivaTo
         CheckBox_RFOutputOn.Enabled = False
         CheckBox_Cont.Enabled = False
 
-        FrequencyUpDown.Value = CDec(10005)
-        FreqStepUpDown.Value = CDec(0.000001)
+        FrequencyUpDown.Value = 10005
+        FreqStepUpDown.Value = 0.000001
         TextBox_FreqStart.Text = "10.000000"
         TextBox_FreqStop.Text = "40000.000000"
         PowerUpDown.TextField_1.Text = "-60.0"
@@ -37,9 +37,8 @@ Partial Public Class PrivaTo
 
         ComboBox_Sweep.Text = "No Sweep"
 
-        Dim tmpval As ULong = CLng(1)
-        SweepUpDown.Value = tmpval
-        DwellTimeUpDown.Value = CDec(0.003)
+        SweepUpDown.Value = 1
+        DwellTimeUpDown.Value = 0.003
         SweepUpDown.TextField_1.Text = "1"
         ComboBox_Direction.Text = "UP"
 

@@ -186,9 +186,8 @@ Partial Public Class PrivaTo
         End If
 
         ' Change value.
-        Dim Value As UInt64 = CULng(SweepUpDown.Value)
         Dim PRet1 As TALDAVEX_ERROR_CODES
-        PRet1 = CurrSynth.SynthObj.SetSweepCount(Value)
+        PRet1 = CurrSynth.SynthObj.SetSweepCount(CULng(SweepUpDown.Value))
 
         ' Process error.
         If (PRet1 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Then
@@ -212,9 +211,8 @@ Partial Public Class PrivaTo
         End If
 
         ' Change value.
-        Dim Value As Double = DwellTimeUpDown.Value
         Dim PRet1 As TALDAVEX_ERROR_CODES
-        PRet1 = CurrSynth.SynthObj.SetDwellTime(Value)
+        PRet1 = CurrSynth.SynthObj.SetDwellTime(DwellTimeUpDown.Value)
 
         ' Process error.
         If (PRet1 <> TALDAVEX_ERROR_CODES.TALDAVEX_OK) Then

@@ -780,7 +780,6 @@ com33:
         ' next we keep on looking for the number until we reach a searchchar '.' or the end
         '' of the string. if we reach the end of the string,
         ' return an error
-        tmpstr = ""
         ' the first non space character is the start of the field
         searchstr = 46      ' '.' ascii char
         ' The length is cntr - rstart_field2, so the space or "r" itself is excluded. "2.10" then

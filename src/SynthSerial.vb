@@ -200,7 +200,6 @@ Module SynthSerial
 
         ReDim rdbuff(maxLen - 1)
 
-        str = ""
         ' The query is framed by CR LF on both sides, the same as in WriteComPort.
         str = Environment.NewLine + ReadStr + Environment.NewLine
 
@@ -223,10 +222,9 @@ Module SynthSerial
             If (USELOGFILE) Then oWrite.WriteLine("ReadComPort read failed, " & str & ",Success=" & CStr(winsuccess) & "buff length=" & CStr(rdbuff.Length) & "BytesRead=" & CStr(BytesRead))
             Return TALDAVEX_ERROR_CODES.TALDAVEX_FAILED_TO_READ_DEVICE
         End If
-        RdData = ""
         ' The whole buffer is decoded, zero padding included. The loop below stops at
         ' BytesRead, so that padding never reaches RdData.
-        RdData = CStr(oEnc.GetString(rdbuff))
+        RdData = oEnc.GetString(rdbuff)
 
         ' Keep only the first answer, some instruments send two answers back '\r\n;'
         idx = 0

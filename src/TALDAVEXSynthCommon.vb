@@ -160,8 +160,7 @@ Friend Module TALDAVEXSynthCommon
         Dim strVal As String = val.ToString
         Dim retStr As String = ""
 
-        Dim dlg_provider As New NumberFormatInfo()
-        dlg_provider = System.Globalization.CultureInfo.CurrentCulture.NumberFormat
+        Dim dlg_provider As NumberFormatInfo = System.Globalization.CultureInfo.CurrentCulture.NumberFormat
 
         If strVal <> "" Then
             retStr = strVal.Replace(dlg_provider.NumberDecimalSeparator, ".")
@@ -183,11 +182,8 @@ Friend Module TALDAVEXSynthCommon
         ' value.
         Dim MinMaxChk As Boolean = (MinValue <> 0) Or (MaxValue <> 0)
 
-        Dim AtomStr As String
-        AtomStr = atom_string
-
         Try
-            val = CDbl(AtomStr)
+            val = CDbl(atom_string)
         Catch
             AtomOK = False
         End Try
@@ -214,13 +210,10 @@ Friend Module TALDAVEXSynthCommon
 
         Dim MinMaxChk As Boolean = (MinValue <> 0) Or (MaxValue <> 0)
 
-        Dim AtomStr As String
-        AtomStr = atom_string
-
         Try
             ' CUInt rounds fractional text half to even, so "2.5" gives 2. Negative or
             ' too-large text throws and is reported as False.
-            uval = CUInt(AtomStr)
+            uval = CUInt(atom_string)
         Catch
             AtomOK = False
         End Try

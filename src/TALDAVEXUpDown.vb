@@ -67,8 +67,7 @@ Public Class TALDAVEXUpDown
         InUpdateVal = True
         If RefreshTextField Then
             ' With DisplayScale 1000 and the default format, a value of 1500 shows as 1.500000.
-            Dim TxtVal As String = CStr(Format(NewVal / m_DisplayScale, m_DisplayFormat))
-            TextField_1.Text = TxtVal.ToString
+            TextField_1.Text = Format(NewVal / m_DisplayScale, m_DisplayFormat)
             ' Change is raised only after a text refresh, outside initialization, and for an
             ' in-range value.
             If Not InUpdate And TextField_1.BackColor = m_NormalBackColor Then
@@ -238,16 +237,16 @@ Public Class TALDAVEXUpDown
         End If
         UpButton.Height = buttonsize
         UpButton.Width = buttonsize
-        UpButton.Left = CInt(Me.Width - buttonsize)
+        UpButton.Left = Me.Width - buttonsize
         UpButton.Top = 0
 
         DownButton.Height = buttonsize
         DownButton.Width = buttonsize
-        DownButton.Left = CInt(Me.Width - buttonsize)
+        DownButton.Left = Me.Width - buttonsize
         DownButton.Top = buttonsize
 
         TextField_1.Left = 0
-        TextField_1.Width = CInt(Me.Width - buttonsize - 1)
+        TextField_1.Width = Me.Width - buttonsize - 1
         TextField_1.Top = CInt((Me.Height - TextField_1.Height) / 2)
         ' Top above is computed from the height before this assignment.
         TextField_1.Height = CInt(Me.Font.Size * 34.375 + 2 * m_BorderWidth)
