@@ -728,32 +728,32 @@ Public Class SynthClass
         Dim errcode As TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES
 
         errcode = SynthSerial.ReadComPort(m_Handle, "*IDN?", resp)
-        Dim searchchar As Int32 = 44
+        Dim commaChar As Int32 = 44
         Dim foundchar As Int32 = 0
         Dim tmpstr As String
-        Dim searchstr As Int32
-        Dim startstr As Int32
+        Dim dotChar As Int32
+        Dim spaceChar As Int32
         Dim rstart_field2 As Int32
         '' we'll scan the whole string to find the third instance of that character
         '' the rev. number is in the third field
         Dim chartest As Int32       ' integer value of the test char
         Dim maxlen As Int32 = Len(resp)
-        ' Leaving this loop by GoTo keeps cntr on the third comma, and com31 depends on that
-        ' position.
+        ' Leaving this loop by GoTo keeps cntr on the third comma, and ThirdCommaFound depends on
+        ' that position.
         For cntr = 1 To maxlen
             chartest = Asc(Mid(resp, cntr, 1))
-            If chartest = searchchar Then
+            If chartest = commaChar Then
                 foundchar = foundchar + 1
                 If foundchar = 3 Then
                     '' 3rd char was found; this is where the Version definition starts
-                    GoTo com31
+                    GoTo ThirdCommaFound
                 End If
             End If
         Next
         ' if we got here then the number is not found, or some other problem occurred.
         SwRev = 0.0#
-        GoTo com32
-com31:
+        GoTo Done
+ThirdCommaFound:
         '' now we'll start looking for the revision number; this is identified by the Vspaces
         '' or a number or certain letters following the dot. 
         '' this could be followed by anything except for the #, but we'll assume it's
@@ -761,27 +761,27 @@ com31:
         '' the first non space character is the start of the field
         cntr = cntr + 1
         rstart_field2 = cntr
-        startstr = 32       ' ascii char for space
-        Dim startstr_2 = 114    'ascii char for "r"
+        spaceChar = 32       ' ascii char for space
+        Dim rChar = 114    'ascii char for "r"
         ' The last character of the reply is never tested, so a revision field that runs to the
         ' end of the string is treated as not found.
         While cntr < maxlen
             chartest = Asc(Mid(resp, cntr, 1))
-            If chartest = startstr Or chartest = startstr_2 Then
-                GoTo com33
+            If chartest = spaceChar Or chartest = rChar Then
+                GoTo RevisionEndFound
             End If
             cntr = cntr + 1
         End While
         ' if we get here then there's something wrong.
         SwRev = 0.0#
-        GoTo com32
+        GoTo Done
 
-com33:
-        ' next we keep on looking for the number until we reach a searchchar '.' or the end
+RevisionEndFound:
+        ' next we keep on looking for the number until we reach a dotChar '.' or the end
         '' of the string. if we reach the end of the string,
         ' return an error
         ' the first non space character is the start of the field
-        searchstr = 46      ' '.' ascii char
+        dotChar = 46      ' '.' ascii char
         ' The length is cntr - rstart_field2, so the space or "r" itself is excluded. "2.10" then
         ' parses to 2.1.
         tmpstr = Mid(resp, rstart_field2, (cntr - rstart_field2))
@@ -789,27 +789,27 @@ com33:
             Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
         End If
 
-com34:
+FindFpgaDot:
         '' unless we made some mistake, we should hopefully be away of
         ''the common errors
         '' now the rest of the string will hopefully be composed
         ' of one string, followed by a space then our FPGA number.
         chartest = Asc(Mid(resp, cntr, 1))
-        If (chartest = searchstr) Then
+        If (chartest = dotChar) Then
             ' we found the point; read the next three characters as the FpgaRev
             ' Note that in the future there could be different formats for the Fpga Rev.
             tmpstr = Mid(resp, (cntr - 1), 3)
             If Not TALDAVEXSynthCommon.toDouble(tmpstr, FpgaRev) Then
                 Return TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE
             End If
-            GoTo com32
+            GoTo Done
         End If
         cntr = cntr + 1
 
         ' If no dot is found, FpgaRev is left unchanged and the function returns 0.
-        If cntr < maxlen Then GoTo com34
+        If cntr < maxlen Then GoTo FindFpgaDot
 
-com32:
+Done:
         Return errcode
     End Function
 
