@@ -1,9 +1,3 @@
-#Region " Imports "
-
-Imports TALDAVEXSynthClass
-
-#End Region ' Imports
-
 Partial Public Class PrivaTo
     Inherits System.Windows.Forms.UserControl
 

@@ -2,7 +2,7 @@ Option Explicit On
 
 Imports System.IO
 Imports System.Runtime.InteropServices
-Imports TALDAVEXSynthCommon
+Imports PrivaTo.TALDAVEXSynthCommon
 
 Module SynthSerial
     ''' <summary>
