@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 2, 4, 5, 6 and 27: remap, open, refresh, close and unplug against synthesizer stand-ins.
+''' Remap, open, refresh, close and unplug against synthesizer stand-ins.
 ''' </summary>
 Public Class HardwareTests
 

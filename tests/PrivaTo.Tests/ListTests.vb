@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 24: the list mode window against the synthesizer stand-in, and the rules it rests on.
+''' The list mode window against the synthesizer stand-in, and the rules it rests on.
 ''' </summary>
 Public Class ListTests
 

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 3: picking another synthesizer from the list.
+''' Picking another synthesizer from the list.
 ''' </summary>
 Public Class PickTests
 

@@ -1,6 +1,6 @@
 ''' <summary>
-''' Jobs 7 to 17, 21 to 23, 25, 28 and 29: each setting reaches the synthesizer stand-in from its
-''' control, and the refreshed window shows what the device reports. Then the rules they rest on.
+''' Each setting reaches the synthesizer stand-in from its control, and the refreshed window shows
+''' what the device reports. Then the rules they rest on.
 ''' </summary>
 Public Class SettingsTests
 

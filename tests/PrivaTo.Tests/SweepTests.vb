@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 18 to 20: sweeps started, followed, stopped and triggered, continuous sweeps, and the
+''' Sweeps started, followed, stopped and triggered, continuous sweeps, and the
 ''' T2100 compatible mode with its device restart.
 ''' </summary>
 Public Class SweepTests
