@@ -144,9 +144,9 @@ Partial Public Class PrivaTo
             ' only when none is attached yet.
             If (CurrSynth.SynthObj Is Nothing) Then
                 Retval = 0
-                Dim xSynthObj As New SynthClass
-                xSynthObj.Init(CurrSynth.Type)
-                CurrSynth.SynthObj = xSynthObj
+                Dim NewSynth As New SynthClass
+                NewSynth.Init(CurrSynth.Type)
+                CurrSynth.SynthObj = NewSynth
             End If
 
             ' A nonzero return is a failure, and the object is dropped even if it was made before
@@ -159,9 +159,9 @@ Partial Public Class PrivaTo
                 Exit Sub
             End If
 
-            Dim xversion As Int32
-            xversion = CurrSynth.SynthObj.GetFirmwareRev()
-            If (xversion = TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE) Then
+            Dim FirmwareRet As Int32
+            FirmwareRet = CurrSynth.SynthObj.GetFirmwareRev()
+            If (FirmwareRet = TALDAVEX_ERROR_CODES.TALDAVEX_VALUE_OUT_OF_RANGE) Then
                 ' IF WE CAN'T GET THE SYNTH FIRMWARE REVISION
                 ' THEN OPEN WAS NOT SUCCESS. THIS HAPPEN IF WE
                 ' OPEN ALTHOUGH THE CLOSE HAS NOT FINISHED YET.
@@ -241,29 +241,29 @@ Partial Public Class PrivaTo
     Private Sub ComboBox_ReMap_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_ReMap.SelectedIndexChanged
         ' THIS HANDLES SELECTING A DIFFERENT SYNTH MODULE
 
-        Dim sq As String
-        Dim xm As String
-        Dim xs As String
+        Dim EntryText As String
+        Dim EntryModel As String
+        Dim EntrySerial As String
         Dim i As Int32
         Dim Foundit As Boolean = False
 
-        sq = ComboBox_ReMap.Text
+        EntryText = ComboBox_ReMap.Text
 
         ' Entry text is "TALDAVEX-T<model>#<serial>", as MapHardware writes it: the 4-character
         ' model starts at index 10 and the serial follows the "#" at index 14. Shorter text makes
         ' Substring throw.
-        xm = sq.Substring(10, 4)
-        xs = sq.Substring(15)
+        EntryModel = EntryText.Substring(10, 4)
+        EntrySerial = EntryText.Substring(15)
 
         ' IF THIS IS THE CURRENT SYNTH THEN RETURN NO CHANGE
-        If ((CurrSynth.Model = xm) And (CurrSynth.Serial = xs)) Then
+        If ((CurrSynth.Model = EntryModel) And (CurrSynth.Serial = EntrySerial)) Then
             Exit Sub
         End If
 
         ' LETS FIND THIS NEW DEVICE IN THE SynthList()
         For i = 0 To (NumSynthList - 1)
             ' Units are matched by model and serial, not by COMID, and the first match wins.
-            If ((SynthList(i).Model = xm) And (SynthList(i).Serial = xs)) Then
+            If ((SynthList(i).Model = EntryModel) And (SynthList(i).Serial = EntrySerial)) Then
                 CurrSynth = SynthList(i)
                 Foundit = True
                 ' No object yet: offer OPEN with the controls disabled.
