@@ -75,12 +75,8 @@ Module SynthSerial
     '##############################################################################################
     Function OpenComPort(ByVal PortStr As String, ByRef handle As IntPtr) As TALDAVEX_ERROR_CODES
 
-        Dim BaudRate As Integer = 256
         Dim err As Integer
-        Dim isPortSet As Byte = 0
         Dim Timeout As COMMTIMEOUTS
-
-        Dim buff(BaudRate) As Byte
         Dim success As Boolean
         'Check if the port number is passed
 
