@@ -665,8 +665,8 @@ Public Class SynthClass
         If SynthSerial.OpenComPort(port, ComPortHandle) <> TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OK Then
             errcode = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OPEN_DEVICE_FAILED    ' routine did not execute
         Else
-            ' Both 0 and -1 count as invalid handles and give error 19. m_Open is set only when a
-            ' handle is kept.
+            ' Both 0 and -1 count as invalid handles and give TALDAVEX_OPEN_DEVICE_FAILED. m_Open is
+            ' set only when a handle is kept.
             If ComPortHandle = 0 Or ComPortHandle.ToInt32() = -1 Then
                 ' something did wrong in opening the com port.
                 errcode = TALDAVEXSynthCommon.TALDAVEX_ERROR_CODES.TALDAVEX_OPEN_DEVICE_FAILED    ' routine did not execute
